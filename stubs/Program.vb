@@ -1,8 +1,9 @@
 ' Stand-in for the online reverse geocoding service, which can't be had here:
 ' /reverse?lat=…&lon=… answers {"address":{"city":"…"}} with the city of its table nearest to that position.
 Module Program
-    ReadOnly Cities As (Name As String, Lat As Double, Lon As Double)() = {("Paris", 48.857, 2.352), ("Berlin", 52.52, 13.405), ("Madrid", 40.417, -3.704),
-                       ("Rome", 41.903, 12.496), ("London", 51.507, -0.128)}
+    ReadOnly Cities As (Name As String, Lat As Double, Lon As Double)() = {
+        ("Paris", 48.857, 2.352), ("Berlin", 52.52, 13.405), ("Madrid", 40.417, -3.704),
+        ("Rome", 41.903, 12.496), ("London", 51.507, -0.128)}
 
     Sub Main()
         Dim listener As New Net.HttpListener()
