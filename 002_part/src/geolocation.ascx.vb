@@ -6,7 +6,7 @@ Partial Class Controls_GeoLocation
 
     Protected Sub Timer1_Tick(sender As Object, e As System.EventArgs) Handles Timer1.Tick
         If Request.Cookies("cityname") IsNot Nothing Then
-            Label1.Text = Server.HtmlEncode(Request.Cookies("cityname").Value.ToString())
+            Label1.Text = Server.HtmlEncode(Request.Cookies("cityname").Value)
         End If
 
         ' A missing or empty cookie keeps the timer polling.
